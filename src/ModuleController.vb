@@ -70,6 +70,7 @@ Public Class ModuleController
         _translator.RegisterEntityTranslator(New LocalAgenciesTranslator)
         _translator.RegisterEntityTranslator(New LocalAgencyTranslator)
         _translator.RegisterEntityTranslator(New ClinicListTranslator)
+        _translator.RegisterEntityTranslator(New FamilyClinicTranslator)
     End Sub
 #End Region
 
