@@ -93,6 +93,7 @@ Namespace TALMEBEX.Infrastructure.Layout
         Public txtFocus As New TextBox With {.Location = New Point(-100, -100), .TabStop = False}
 
         Public Sub New()
+            FormBorderStyle = FormBorderStyle.None
             Controls.AddRange(New System.Windows.Forms.Control() {_header, lblmodifiedDate, lblModifiedUser, txtFocus})
         End Sub
 

@@ -29,7 +29,7 @@ Public Class ShellForm
 
     Public Sub New()
         Text = "Clinic Administration"
-        ClientSize = New Size(800, 560)
+        ClientSize = New Size(1000, 700)
         Dim menu As New MenuStrip()
         menu.Items.AddRange(New ToolStripItem() {SearchClinicsMenu, CloseMenu})
         Dim status As New StatusStrip()

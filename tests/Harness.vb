@@ -37,8 +37,7 @@ Public Class Screen
     Public Sub Search(ByVal clinicName As String, Optional ByVal status As String = "", Optional ByVal agencyID As Short = 0, Optional ByVal clinicID As String = "")
         View.txtClinicNameMain.Text = clinicName
         View.txtClinicIDMain.Text = clinicID
-        View.cboStatusMain.SelectedIndex = View.cboStatusMain.FindStringExact(Presenter(status))
-        If status = "" Then View.cboStatusMain.SelectedIndex = 0
+        View.cboStatusMain.SelectedIndex = If(status = "", 0, View.cboStatusMain.FindStringExact(Presenter(status)))
         View.cboLocalAgencyID.SelectedValue = agencyID
         View.btnSearch.PerformClick()
     End Sub
@@ -48,10 +47,11 @@ Public Class Screen
     End Function
 
     ''' <summary>
-    ''' Calls a control's protected On... method, as a user's click or key press does.
+    ''' Calls a control's protected On... method or a view's event handler, as a user's click or key
+    ''' press does.
     ''' </summary>
-    Public Shared Sub Raise(ByVal control As Object, ByVal method As String, ByVal e As EventArgs)
-        control.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(control, {e})
+    Public Shared Sub Raise(ByVal target As Object, ByVal method As String, ByVal ParamArray arguments As Object())
+        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, arguments)
     End Sub
 
     Public Shared Function ErrorText(ByVal errorId As Integer) As String

@@ -94,12 +94,12 @@ Public Class SearchScreenTests
         Dim screen As New Screen()
         screen.Search("clinic", "")
         Dim grid = screen.View.grdSearchResults
-        Dim click = Function(column As Integer) New DataGridViewCellMouseEventArgs(column, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
-        Screen.Raise(grid, "OnColumnHeaderMouseClick", click(1))
+        Dim click = Sub(column As Integer) Screen.Raise(screen.View, "grdSearchResults_ColumnHeaderMouseClick", grid, New DataGridViewCellMouseEventArgs(column, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
+        click(1)
         Assert.Equal({"10101", "10102", "20501", "20502", "31801"}, screen.Column(1))
-        Screen.Raise(grid, "OnColumnHeaderMouseClick", click(1))
+        click(1)
         Assert.Equal({"31801", "20502", "20501", "10102", "10101"}, screen.Column(1))
-        Screen.Raise(grid, "OnColumnHeaderMouseClick", click(0))
+        click(0)
         Assert.Equal("Hillcrest Clinic", screen.Column(0).First())
     End Sub
 
