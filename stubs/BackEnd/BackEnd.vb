@@ -106,24 +106,19 @@ Namespace TALMEBEX.CodeController.Services
     ''' Stand-in for the code table service.
     ''' </summary>
     Public Class CodeService
-        Private Shared Function Codes(ByVal codeId As Integer) As IEnumerable(Of cCode)
-            Return From code In BackEnd.Data.Elements("CodeType").Where(Function(t) CInt(t.Attribute("CodeID")) = codeId).Elements("Code")
-                   Select New cCode With {.AssignedCd = CStr(code.Attribute("AssignedCd")), .LongDc = CStr(code.Attribute("LongDc")), .Status = CStr(code.Attribute("Status"))}
-        End Function
-
         ''' <summary>
         ''' The codes of a code table; with addBlank an empty code comes first.
         ''' </summary>
         Public Function GetCodeList(ByVal codeId As Integer, ByVal addBlank As Boolean) As cCodeType
             Dim result As New cCodeType()
             If addBlank Then result.cCodeList.Add(New cCode())
-            result.cCodeList.AddRange(Codes(codeId))
+            result.cCodeList.AddRange(From code In BackEnd.Data.Elements("CodeType").Where(Function(t) CInt(t.Attribute("CodeID")) = codeId).Elements("Code")
+                                      Select New cCode With {.AssignedCd = CStr(code.Attribute("AssignedCd")), .LongDc = CStr(code.Attribute("LongDc")), .Status = CStr(code.Attribute("Status"))})
             Return result
         End Function
 
         Public Function GetCodeDescription(ByVal codeId As Integer, ByVal cdValue As String) As String
-            Dim code As cCode = Codes(codeId).FirstOrDefault(Function(c) c.AssignedCd = cdValue)
-            Return If(code Is Nothing, String.Empty, code.LongDc)
+            Return GetCodeList(codeId, False)(cdValue)
         End Function
     End Class
 

@@ -46,10 +46,11 @@ Namespace Microsoft.Practices.CompositeUI
         End Property
 
         Private Function Topic(ByVal name As String) As EventTopic
+            Dim topics As Dictionary(Of String, EventTopic) = Root._topics
             Dim found As EventTopic = Nothing
-            If Not Root._topics.TryGetValue(name, found) Then
+            If Not topics.TryGetValue(name, found) Then
                 found = New EventTopic()
-                Root._topics.Add(name, found)
+                topics.Add(name, found)
             End If
             Return found
         End Function
@@ -205,8 +206,9 @@ Namespace Microsoft.Practices.CompositeUI
         Default Public ReadOnly Property Item(ByVal name As String) As IWorkspace
             Get
                 Dim owner As WorkItem = _owner
+                Dim workspace As IWorkspace = Nothing
                 Do While owner IsNot Nothing
-                    If owner.Workspaces._workspaces.ContainsKey(name) Then Return owner.Workspaces._workspaces(name)
+                    If owner.Workspaces._workspaces.TryGetValue(name, workspace) Then Return workspace
                     owner = owner.Parent
                 Loop
                 Return Nothing

@@ -64,12 +64,11 @@ Namespace Microsoft.Practices.CompositeUI.EventBroker
         Public Sub Fire(ByVal sender As Object, ByVal e As System.EventArgs)
             For Each subscription In _subscriptions.ToList()
                 If Not _subscriptions.Contains(subscription) Then Continue For
-                Dim arguments As Object() = {sender, e}
-                Dim target = subscription
+                Dim deliver As SendOrPostCallback = Sub(state) subscription.Method.Invoke(subscription.Owner, {sender, e})
                 If subscription.OnUserInterface AndAlso subscription.Context IsNot Nothing AndAlso subscription.Thread IsNot Thread.CurrentThread Then
-                    subscription.Context.Send(Sub(state) target.Method.Invoke(target.Owner, arguments), Nothing)
+                    subscription.Context.Send(deliver, Nothing)
                 Else
-                    subscription.Method.Invoke(subscription.Owner, arguments)
+                    deliver(Nothing)
                 End If
             Next
         End Sub
