@@ -201,6 +201,7 @@ Public Class ClinicSearchView
         Dim selectedClinicID As Nullable(Of Int32)
         Dim selectedClinicName As String
         Dim selectedStatus As String = Nothing
+        Dim typedClinicID As Integer
 
         ' A blank or "0" value means no local agency filter.
         If Me.cboLocalAgencyID.SelectedValue.ToString().Trim() = "" Or Me.cboLocalAgencyID.SelectedValue.ToString().Trim() = "0" Then
@@ -211,8 +212,12 @@ Public Class ClinicSearchView
 
         If Me.txtClinicIDMain.Text.Trim() = "" Then
             selectedClinicID = Nothing
+        ElseIf Integer.TryParse(Me.txtClinicIDMain.Text, typedClinicID) Then
+            selectedClinicID = typedClinicID
         Else
-            selectedClinicID = Integer.Parse(Me.txtClinicIDMain.Text)
+            ' Text that is not a clinic number (pasted, say) matches no clinic.
+            _presenter.CreateNoResultsError(False)
+            Exit Sub
         End If
         If Me.txtClinicNameMain.Text.Trim() = "" Then
             selectedClinicName = Nothing

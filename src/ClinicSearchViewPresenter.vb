@@ -283,7 +283,7 @@ Public Class ClinicSearchViewPresenter
 
             ' Called in both cases so every search raises ShowMessages, with an empty list when
             ' rows were found.
-            If ClinicSearchResultsData.FilterClinicSearchList.Count = 0 Then
+            If ClinicSearchResultsData Is Nothing OrElse ClinicSearchResultsData.FilterClinicSearchList.Count = 0 Then
                 CreateNoResultsError(False)
             Else
                 CreateNoResultsError(True)

@@ -93,7 +93,7 @@ Public Class RowsProxy
     Public ReadOnly Rows As New List(Of ClinicSearch)
 
     Public Sub Add(ByVal name As String, ByVal effectiveInDays As Integer, Optional ByVal endInDays As Integer? = Nothing)
-        Dim today As Date = Date.SpecifyKind(Date.Today, DateTimeKind.Utc)
+        Dim today As Date = Date.Today.ToUniversalTime()
         Rows.Add(New ClinicSearch With {.ID = Guid.NewGuid(), .FFClinicID = Rows.Count + 1, .FFLocalAgencyID = 1, .Name = name,
                  .StatusEffectiveDt = today.AddDays(effectiveInDays), .StatusEndDt = If(endInDays.HasValue, today.AddDays(endInDays.Value), CType(Nothing, Date?))})
     End Sub

@@ -87,6 +87,8 @@ Public Class SearchScreenTests
         Assert.True(sixth.Handled)
         screen.Search("", "", 0, "10101")
         Assert.Equal({"Riverbend Main Clinic"}, screen.Column(0))
+        screen.Search("", "", 0, "1O1")
+        Assert.Equal(Screen.ErrorText(9032), screen.Spy.Messages.Last().Single().PublicErrorDc)
     End Sub
 
     <Fact>

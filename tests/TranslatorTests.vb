@@ -3,13 +3,26 @@ Imports TALMEBEX.Services.SystemAdministration.BusinessObjects
 Imports TALMEBEX.SystemAdmin.SystemWide.ClinicSearch.Interface.BusinessEntities
 
 ''' <summary>
-''' The module's translators as the program registers them.
+''' The module's translators as the program registers them, in a zone eleven hours behind UTC, where
+''' the 10:30 UTC test times fall on the day before.
 ''' </summary>
 Public Class TranslatorTests
+    Implements IDisposable
 
     Private Shared ReadOnly SignedIn As New Guid("4aa57f18-abf3-42e8-922a-15d8737fb6ed")
     Private Shared ReadOnly OtherUser As New Guid("3bab4699-e2df-4326-ac92-261bc17e62f4")
     Private ReadOnly _translator As IEntityTranslatorService = TALMEBEX.Shell.Program.Start().RootWorkItem.Services.Get(Of IEntityTranslatorService)()
+    Private ReadOnly _zone As String = Environment.GetEnvironmentVariable("TZ")
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("TZ", "Pacific/Pago_Pago")
+        TimeZoneInfo.ClearCachedData()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("TZ", _zone)
+        TimeZoneInfo.ClearCachedData()
+    End Sub
 
     ''' <summary>
     ''' A service object with every value member set to a value of its own, dates in UTC.
@@ -40,6 +53,28 @@ Public Class TranslatorTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' Checks that each shown date with a date-only twin has its local day there, then moves it a
+    ''' day on, as a user's edit does; gives the edited values by name.
+    ''' </summary>
+    Private Shared Function CheckDaysAndEdit(ByVal shown As Object) As Dictionary(Of String, Date)
+        Dim edited As New Dictionary(Of String, Date)
+        For Each member In shown.GetType().GetProperties().Where(Function(p) shown.GetType().GetProperty(p.Name & "AsSaved") IsNot Nothing)
+            Dim value As Date = CDate(member.GetValue(shown, Nothing))
+            Assert.Equal(Of Date?)(value.Date, CType(shown.GetType().GetProperty(member.Name & "Date").GetValue(shown, Nothing), Date?))
+            edited(member.Name) = value.AddDays(1)
+            member.SetValue(shown, edited(member.Name), Nothing)
+        Next
+        Assert.NotEmpty(edited)
+        Return edited
+    End Function
+
+    Private Shared Sub AssertSentInUtc(ByVal edited As Dictionary(Of String, Date), ByVal sent As Object)
+        For Each pair In edited
+            Assert.Equal(Of Date?)(pair.Value.ToUniversalTime(), CType(sent.GetType().GetProperty(pair.Key).GetValue(sent, Nothing), Date?))
+        Next
+    End Sub
+
     <Fact>
     Public Sub ClinicSearchResultsGoToTheScreenAndBackWithEveryField()
         Dim row = Filled(Of ClinicSearch)()
@@ -49,6 +84,7 @@ Public Class TranslatorTests
         Assert.Equal({"note"}, screen.cServiceMessages)
         Dim back = _translator.Translate(Of ClinicSearchResultsDatasetEntity)(screen)
         AssertKept(row, back.ClinicSearchList.Single())
+        CheckDaysAndEdit(shown)
     End Sub
 
     <Fact>
@@ -65,11 +101,11 @@ Public Class TranslatorTests
         rows(1).StatusEndDt = Nothing
         rows(2).StatusEndDt = Date.Today
         Dim back = _translator.Translate(Of ClinicSearch())(rows)
-        Assert.Equal(rows(0).StatusEffectiveDt, back(0).StatusEffectiveDt)
-        Assert.Equal(rows(0).StatusEndDt, back(0).StatusEndDt)
+        Assert.Equal(rows(0).StatusEffectiveDt.ToUniversalTime(), back(0).StatusEffectiveDt)
+        Assert.Equal(Of Date?)(rows(0).StatusEndDt.Value.ToUniversalTime(), back(0).StatusEndDt)
         Assert.Equal(DateTimeKind.Utc, back(1).StatusEffectiveDt.Kind)
         Assert.Null(back(1).StatusEndDt)
-        Assert.Equal(Of Date?)(Date.Today, back(2).StatusEndDt)
+        Assert.Equal(Of Date?)(Date.Today.ToUniversalTime(), back(2).StatusEndDt)
     End Sub
 
     <Fact>
@@ -85,6 +121,8 @@ Public Class TranslatorTests
         Dim back = _translator.Translate(Of LocalAgenciesEntity)(screen)
         AssertKept(agency, back.LocalAgencyList.Single())
         AssertKept(clinic, back.LocalAgencyList.Single().ClinicListList.Single())
+        Dim edited = CheckDaysAndEdit(shown.cClinicListList.Single())
+        AssertSentInUtc(edited, _translator.Translate(Of LocalAgenciesEntity)(screen).LocalAgencyList.Single().ClinicListList.Single())
     End Sub
 
     <Fact>
@@ -99,6 +137,11 @@ Public Class TranslatorTests
         Dim back = _translator.Translate(Of ClinicsDatasetEntity)(screen)
         AssertKept(clinic, back.ClinicList.Single())
         AssertKept(family, back.ClinicList.Single().FamilyClinicList.Single())
+        Dim editedClinic = CheckDaysAndEdit(shown)
+        Dim editedFamily = CheckDaysAndEdit(shown.cFamilyClinicList.Single())
+        back = _translator.Translate(Of ClinicsDatasetEntity)(screen)
+        AssertSentInUtc(editedClinic, back.ClinicList.Single())
+        AssertSentInUtc(editedFamily, back.ClinicList.Single().FamilyClinicList.Single())
     End Sub
 
     <Fact>

@@ -124,11 +124,11 @@ Namespace EntityTranslators
                 ' A field counts as unedited when the saved UTC value, converted to local time,
                 ' still equals what is shown. For example, 14:00 UTC is shown as 09:00 at UTC-5;
                 ' if the field still reads 09:00, the 14:00 UTC value goes back untouched.
-                ' Otherwise the edited local value is sent.
+                ' Otherwise the edited local value is sent, converted to UTC.
                 If value.StatusEffectiveDtAsSaved.ToLocalTime().Equals(value.StatusEffectiveDt) Then
                     .StatusEffectiveDt = value.StatusEffectiveDtAsSaved
                 Else
-                    .StatusEffectiveDt = value.StatusEffectiveDt
+                    .StatusEffectiveDt = value.StatusEffectiveDt.ToUniversalTime()
                 End If
                 'We need to pass what the database sent; any other value will cause
                 'optimistic concurrency to fail.
@@ -140,8 +140,8 @@ Namespace EntityTranslators
                     .StatusEndDt = value.StatusEndDtAsSaved
                 Else
                     ' Covers an end date that was edited, cleared to Nothing, or added where none
-                    ' had been saved.
-                    .StatusEndDt = value.StatusEndDt
+                    ' had been saved, in UTC.
+                    .StatusEndDt = value.StatusEndDt?.ToUniversalTime()
                 End If
             End With
 
@@ -216,7 +216,7 @@ Namespace EntityTranslators
                 'with updates.
                 .StatusEffectiveDtAsSaved = value.StatusEffectiveDt
                 'Set only date for user
-                .StatusEffectiveDtDate = value.StatusEffectiveDt.Date
+                .StatusEffectiveDtDate = .StatusEffectiveDt.Date
                 ' The original recorded here is the local-time value the user sees, not the UTC
                 ' value kept in StatusEffectiveDtAsSaved.
                 .OriginalValues.Add("StatusEffectiveDt", .StatusEffectiveDt)
@@ -224,7 +224,7 @@ Namespace EntityTranslators
                 If value.StatusEndDt.HasValue Then
                     .StatusEndDt = value.StatusEndDt.Value.ToLocalTime()
                     .StatusEndDtAsSaved = value.StatusEndDt
-                    .StatusEndDtDate = value.StatusEndDt.Value.Date
+                    .StatusEndDtDate = .StatusEndDt.Value.Date
                 Else
                     ' With no end date, both the shown value and the saved value stay Nothing.
                     ' BusinessToService then takes its both-Nothing branch and sends Nothing back.

@@ -120,11 +120,11 @@ Namespace EntityTranslators
 
             ' If the local value still matches the stored one, the stored value is sent back
             ' untouched, so an unedited date survives the round trip exactly; otherwise the edited
-            ' local value is sent.
-            If value.StatusEffectiveDtAsSaved.ToLocalTime().Equals(value.StatusEffectiveDt) Then retObj.StatusEffectiveDt = value.StatusEffectiveDtAsSaved Else retObj.StatusEffectiveDt = value.StatusEffectiveDt
+            ' local value is sent, converted to UTC.
+            If value.StatusEffectiveDtAsSaved.ToLocalTime().Equals(value.StatusEffectiveDt) Then retObj.StatusEffectiveDt = value.StatusEffectiveDtAsSaved Else retObj.StatusEffectiveDt = value.StatusEffectiveDt.ToUniversalTime()
             ' Same rule for the optional end date; both empty sends Nothing, and a date added or
             ' cleared counts as edited.
-            If (value.StatusEndDt.HasValue AndAlso value.StatusEndDtAsSaved.HasValue AndAlso value.StatusEndDtAsSaved.Value.ToLocalTime().Equals(value.StatusEndDt.Value)) OrElse (Not value.StatusEndDt.HasValue AndAlso Not value.StatusEndDtAsSaved.HasValue) Then retObj.StatusEndDt = value.StatusEndDtAsSaved Else retObj.StatusEndDt = value.StatusEndDt
+            If (value.StatusEndDt.HasValue AndAlso value.StatusEndDtAsSaved.HasValue AndAlso value.StatusEndDtAsSaved.Value.ToLocalTime().Equals(value.StatusEndDt.Value)) OrElse (Not value.StatusEndDt.HasValue AndAlso Not value.StatusEndDtAsSaved.HasValue) Then retObj.StatusEndDt = value.StatusEndDtAsSaved Else retObj.StatusEndDt = value.StatusEndDt?.ToUniversalTime()
 
             Return retObj
         End Function
@@ -151,15 +151,14 @@ Namespace EntityTranslators
             ' value is kept for BusinessToService.
             retObj.StatusEffectiveDt = value.StatusEffectiveDt.ToLocalTime()
             retObj.StatusEffectiveDtAsSaved = value.StatusEffectiveDt
-            ' Taken from the stored value, not the local one, so its day can differ from
-            ' StatusEffectiveDt.
-            retObj.StatusEffectiveDtDate = value.StatusEffectiveDt.Date
+            ' Taken from the local value, so it is the day the screen shows.
+            retObj.StatusEffectiveDtDate = retObj.StatusEffectiveDt.Date
             retObj.OriginalValues.Add("StatusEffectiveDt", retObj.StatusEffectiveDt)
 
             If value.StatusEndDt.HasValue Then
                 retObj.StatusEndDt = value.StatusEndDt.Value.ToLocalTime()
                 retObj.StatusEndDtAsSaved = value.StatusEndDt
-                retObj.StatusEndDtDate = value.StatusEndDt.Value.Date
+                retObj.StatusEndDtDate = retObj.StatusEndDt.Value.Date
             Else
                 retObj.StatusEndDt = value.StatusEndDt
                 retObj.StatusEndDtAsSaved = value.StatusEndDt

@@ -167,11 +167,11 @@ Namespace EntityTranslators
             entity.PhoneExt = value.PhoneExt
             ' The service value kept at load is sent back unchanged when its local form still
             ' equals the edited value, so an unedited date goes back exactly as it was stored.
-            ' Otherwise the edited value is sent as it stands.
+            ' Otherwise the edited local value is sent, converted to UTC.
             If value.StatusEffectiveDtAsSaved.ToLocalTime().Equals(value.StatusEffectiveDt) Then
                 entity.StatusEffectiveDt = value.StatusEffectiveDtAsSaved
             Else
-                entity.StatusEffectiveDt = value.StatusEffectiveDt
+                entity.StatusEffectiveDt = value.StatusEffectiveDt.ToUniversalTime()
             End If
             ' The saved value is sent when both values are present and the saved one converts to
             ' the edited one, or when both are empty, in which case Nothing is sent. If only one
@@ -181,7 +181,7 @@ Namespace EntityTranslators
                 OrElse (Not value.StatusEndDt.HasValue AndAlso Not value.StatusEndDtAsSaved.HasValue)) Then
                 entity.StatusEndDt = value.StatusEndDtAsSaved
             Else
-                entity.StatusEndDt = value.StatusEndDt
+                entity.StatusEndDt = value.StatusEndDt?.ToUniversalTime()
             End If
             ' Same rule as StatusEndDt. A sync date that was cleared or newly set always sends the
             ' edited value.
@@ -190,7 +190,7 @@ Namespace EntityTranslators
                 OrElse (Not value.NDTLastSyncDate.HasValue AndAlso Not value.NDTLastSyncDateAsSaved.HasValue)) Then
                 entity.NDTLastSyncDate = value.NDTLastSyncDateAsSaved
             Else
-                entity.NDTLastSyncDate = value.NDTLastSyncDate
+                entity.NDTLastSyncDate = value.NDTLastSyncDate?.ToUniversalTime()
             End If
             ' Child family clinic lists go through the translator service. The deleted list is
             ' sent too, so removals reach the service.
@@ -300,14 +300,13 @@ Namespace EntityTranslators
             ' StatusEffectiveDtAsSaved keeps the service value for the comparison on save.
             entity.StatusEffectiveDt = value.StatusEffectiveDt.ToLocalTime()
             entity.StatusEffectiveDtAsSaved = value.StatusEffectiveDt
-            ' The date part is taken from the service value, not the local one, so it can differ
-            ' by a day from StatusEffectiveDt.
-            entity.StatusEffectiveDtDate = value.StatusEffectiveDt.Date
+            ' The date part is taken from the local value, the day the screen shows.
+            entity.StatusEffectiveDtDate = entity.StatusEffectiveDt.Date
             entity.OriginalValues.Add("StatusEffectiveDt", entity.StatusEffectiveDt)
             If value.StatusEndDt.HasValue Then
                 entity.StatusEndDt = value.StatusEndDt.Value.ToLocalTime()
                 entity.StatusEndDtAsSaved = value.StatusEndDt
-                entity.StatusEndDtDate = value.StatusEndDt.Value.Date
+                entity.StatusEndDtDate = entity.StatusEndDt.Value.Date
             Else
                 ' With no end date, the edited value, the saved value and the date part are all
                 ' left empty.
@@ -319,7 +318,7 @@ Namespace EntityTranslators
             If value.NDTLastSyncDate.HasValue Then
                 entity.NDTLastSyncDate = value.NDTLastSyncDate.Value.ToLocalTime()
                 entity.NDTLastSyncDateAsSaved = value.NDTLastSyncDate
-                entity.NDTLastSyncDateDate = value.NDTLastSyncDate.Value.Date
+                entity.NDTLastSyncDateDate = entity.NDTLastSyncDate.Value.Date
             Else
                 entity.NDTLastSyncDate = value.NDTLastSyncDate
                 entity.NDTLastSyncDateAsSaved = value.NDTLastSyncDate

@@ -142,7 +142,7 @@ Namespace EntityTranslators
                 bo.ModifyDt = value.ModifyDt
             End If
 
-            'if not an invalid date, convert back to local time.
+            'An edited date is converted back to UTC.
             If value.EffectiveDtAsSaved.ToLocalTime().Equals(value.EffectiveDt) Then
                 ' EffectiveDt holds the loaded value in local time and EffectiveDtAsSaved the raw
                 ' one. If the raw value converted to local still matches, the user left it alone
@@ -150,19 +150,19 @@ Namespace EntityTranslators
                 ' UTC-5.
                 bo.EffectiveDt = value.EffectiveDtAsSaved
             Else
-                ' An edited value is passed on as the screen holds it.
-                bo.EffectiveDt = value.EffectiveDt
+                ' An edited value is held in local time on screen and goes back in UTC.
+                bo.EffectiveDt = value.EffectiveDt.ToUniversalTime()
             End If
 
             ' The saved value is reused when both are empty, or when both are set and the saved
             ' one still matches after local conversion. Any other case, including a cleared or
-            ' newly entered end date, sends the screen value.
+            ' newly entered end date, sends the screen value in UTC.
             If (value.EndDt.HasValue AndAlso value.EndDtAsSaved.HasValue AndAlso value.EndDtAsSaved.Value.ToLocalTime().Equals(value.EndDt.Value)) _
                 OrElse _
                 (Not value.EndDt.HasValue AndAlso Not value.EndDtAsSaved.HasValue) Then
                 bo.EndDt = value.EndDtAsSaved
             Else
-                bo.EndDt = value.EndDt
+                bo.EndDt = value.EndDt?.ToUniversalTime()
             End If
 
             Return bo
@@ -200,17 +200,16 @@ Namespace EntityTranslators
             be.LocalModifiedDt = value.ModifyDt.ToLocalTime()
             be.LocalModifiedDate = value.ModifyDt.ToLocalTime().ToString("MM/dd/yyyy")
             ' The screen works in local time; the raw value is kept in EffectiveDtAsSaved for the
-            ' comparison on save. EffectiveDtDate takes the date part of the raw value, not the
-            ' local one.
+            ' comparison on save. EffectiveDtDate takes the date part of the local value.
             be.EffectiveDt = value.EffectiveDt.ToLocalTime()
             be.EffectiveDtAsSaved = value.EffectiveDt
-            be.EffectiveDtDate = value.EffectiveDt.Date
+            be.EffectiveDtDate = be.EffectiveDt.Date
             ' Recorded in local form, so change tracking compares against what the screen shows.
             be.OriginalValues.Add("EffectiveDt", be.EffectiveDt)
             If value.EndDt.HasValue Then
                 be.EndDt = value.EndDt.Value.ToLocalTime()
                 be.EndDtAsSaved = value.EndDt
-                be.EndDtDate = value.EndDt.Value.Date
+                be.EndDtDate = be.EndDt.Value.Date
             Else
                 ' With no end date all three stay empty, which lets BusinessToService send it back
                 ' as empty.
