@@ -68,15 +68,15 @@ Public Class ClinicSearchView
         If Not _presenter.ClinicSearchResultsData Is Nothing Then
 
             Me.BindingSource_Clinic.DataSource = _presenter.ClinicSearchResultsData.FilterClinicSearchList
-            Dim workItemList As cClinicSearch
-            For Each workItemList In Me.BindingSource_Clinic
+            Dim searchResult As cClinicSearch
+            For Each searchResult In Me.BindingSource_Clinic
                 ' "A" unless the status end date is before today. An end date of yesterday gives
                 ' "D"; today or no end date gives "A".
                 Dim StatusCode As String = "A"
-                If (workItemList.StatusEndDtDate.HasValue AndAlso workItemList.StatusEndDtDate.Value < Today.Date) Then
+                If (searchResult.StatusEndDtDate.HasValue AndAlso searchResult.StatusEndDtDate.Value < Today.Date) Then
                     StatusCode = "D"
                 End If
-                workItemList.StatusName = _presenter.RecordStatusCodeTypes(StatusCode)
+                searchResult.StatusName = _presenter.RecordStatusCodeTypes(StatusCode)
             Next
               Dim dt As New Data.DataTable()
 

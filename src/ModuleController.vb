@@ -48,7 +48,7 @@ Public Class ModuleController
     ''' Runs on the UI thread because it creates and shows a view.
     ''' </summary>
     <EventSubscription("Search Clinics", Thread:=ThreadOption.UserInterface)> _
-    Public Sub OnShowOtherNames(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Sub OnSearchClinics(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim subView As Object
 
         subView = Me.ShowViewInWorkspace(Of ClinicSearchView)("MainWorkspace")

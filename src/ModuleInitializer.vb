@@ -17,8 +17,8 @@ Public Class ModuleInitializer
         MyBase.Load()
         ' Each Load adds a child work item under the root and runs its controller, which sets up
         ' this module's translators and services.
-        Dim ex As ControlledWorkItem(Of ModuleController) = _rootWorkItem.WorkItems.AddNew(Of ControlledWorkItem(Of ModuleController))()
-        ex.Controller.Run()
+        Dim moduleWorkItem As ControlledWorkItem(Of ModuleController) = _rootWorkItem.WorkItems.AddNew(Of ControlledWorkItem(Of ModuleController))()
+        moduleWorkItem.Controller.Run()
 
     End Sub
 
