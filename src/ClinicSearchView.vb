@@ -46,10 +46,9 @@ Public Class ClinicSearchView
     ''' </summary>
     Private Sub GrdSearchResults_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles grdSearchResults.CellContentClick
 
-        ' RowIndex is -1 for the header row. Column 0 is the Clinic Name link, and cell 4 is the
-        ' hidden ClinicGuid column bound to ID.
-        If e.RowIndex <> -1 And e.ColumnIndex = 0 Then
-            Dim o As Object = Me.grdSearchResults.Rows(e.RowIndex).Cells(4).Value
+        ' RowIndex is -1 for the header row. The hidden ClinicGuid column is bound to ID.
+        If e.RowIndex <> -1 And e.ColumnIndex = ClinicName.Index Then
+            Dim o As Object = Me.grdSearchResults.Rows(e.RowIndex).Cells(ClinicGuid.Index).Value
             ' Only a Guid value opens a clinic; empty or other values are ignored.
             If TypeOf (o) Is Guid Then
                 Me._presenter.SetSearchGuidID(CType(o, Guid))
@@ -87,7 +86,7 @@ Public Class ClinicSearchView
             Dim columns() As PropertyInfo = BindingSource_Clinic.Item(0).[GetType]().GetProperties()
             Dim dataTableColumns As New List(Of String)()
             For Each pro As PropertyInfo In columns
-                Dim typeName As String = pro.PropertyType.Name.ToString()
+                Dim typeName As String = pro.PropertyType.Name
                 ' DataTable columns cannot be Nullable(Of T), so nullable properties become String
                 ' columns, except Int32 and DateTimeOffset, which keep their underlying type. For
                 ' example, a Nullable(Of Date) property becomes a String column.
@@ -142,9 +141,8 @@ Public Class ClinicSearchView
         Dim colIndx As Int16 = 0
         For Each column As String In columns
             Dim pro As PropertyInfo = instance.GetType().GetProperty(column)
-            Dim value As Object = pro.GetValue(instance, Nothing)
-            values(colIndx) = value
-            colIndx = colIndx + CType(1, Int16)
+            values(colIndx) = pro.GetValue(instance, Nothing)
+            colIndx = colIndx + 1S
         Next
         Return values
 

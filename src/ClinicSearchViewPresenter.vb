@@ -79,8 +79,7 @@ Public Class ClinicSearchViewPresenter
         Dim SecurityService As TALMEBEX.SecurityController.Interface.Services.ISecurityService = _
             WorkItem.Services.Get(Of TALMEBEX.SecurityController.Interface.Services.ISecurityService)(True)
         'Now get the Unit Permissions
-        Dim impactedUnits As TALMEBEX.Infrastructure.Interface.IUnitAccess = SecurityService.GetUnitPermission(viewName)
-        Return impactedUnits
+        Return SecurityService.GetUnitPermission(viewName)
     End Function
     Public Property ClinicSearchResultsData() As cClinicSearchResultsDatasetEntity
         Get
@@ -94,7 +93,7 @@ Public Class ClinicSearchViewPresenter
     Public ReadOnly Property ClinicsData() As cLocalAgenciesEntity
         Get
             ' Each read calls the local agency service again. Nothing is cached here.
-            Return (_laClinicService.GetAllLocalAgencies(True))
+            Return _laClinicService.GetAllLocalAgencies(True)
         End Get
     End Property
     Public ReadOnly Property RecordStatusCodeTypes() As TALMEBEX.CodeController.Interface.BusinessEntities.cCodeType
@@ -116,7 +115,7 @@ Public Class ClinicSearchViewPresenter
     End Property
     Public ReadOnly Property DefaultAgencyStatusCode() As String
         Get
-            Return _rtActive.ToString
+            Return _rtActive
         End Get
     End Property
 
